@@ -57,6 +57,12 @@ Public Class USBtinyTests
         Controls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
     End Sub
 
+    ' Clicks Write and answers the warning with Yes.
+    Private Shared Sub WriteFusesAnsweringYes(form As USBtiny)
+        WhenOpen(Function(f) f.Text = "Warnung: Fuses sollen geschrieben werden", Sub(dialog) ClickButton(dialog, "Yes"))
+        form.writefusebutton.PerformClick()
+    End Sub
+
     <Fact>
     Sub StartOpensTheWindowWithThePartListAndTheSavedChoices()
         Settings.hexfilesetting = "/tmp/last.hex"
@@ -203,8 +209,7 @@ Public Class USBtinyTests
             form.lofusefeld.Text = "E2"
             form.lockcheck.Checked = True
             form.lockfusefeld.Text = "0"
-            WhenOpen(Function(f) f.Text = "Warnung: Fuses sollen geschrieben werden", Sub(dialog) ClickButton(dialog, "Yes"))
-            form.writefusebutton.PerformClick()
+            WriteFusesAnsweringYes(form)
             Assert.Contains("Fuses gesetzt", form.consolenoutput.Text)
 
             form.readfusebutton.PerformClick()
@@ -219,8 +224,7 @@ Public Class USBtinyTests
             Choose(form, "ATmega328P")
             form.hicheck.Checked = True
             form.hfusefeld.Text = ""
-            WhenOpen(Function(f) f.Text = "Warnung: Fuses sollen geschrieben werden", Sub(dialog) ClickButton(dialog, "Yes"))
-            form.writefusebutton.PerformClick()
+            WriteFusesAnsweringYes(form)
             Assert.Contains("FEHLER", form.consolenoutput.Text)
             Assert.DoesNotContain("Fuses gesetzt", form.consolenoutput.Text)
         End Using
