@@ -46,7 +46,16 @@ Module Avrdude
             End If
         Next
 
-        If Not parts.ContainsKey(chipId) Then Return Fail("no chip answers on the USBtinyISP")
+        If Not parts.ContainsKey(chipId) Then
+            ' No chip answers: the failed initialization is told over several lines.
+            Say()
+            Say(Prefix & "initialization failed, rc=-1")
+            Say("             no chip answers on the USBtinyISP;")
+            Say("             check the wiring and the target's power")
+            Say()
+            Say()
+            Return Done(1)
+        End If
         Dim chip = parts(chipId)
         Say()
         Say(Prefix & "AVR device initialized and ready to accept instructions")
