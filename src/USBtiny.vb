@@ -37,6 +37,7 @@ Public Class USBtiny
         p.StartInfo.RedirectStandardError = True
         p.StartInfo.RedirectStandardInput = False
         p.StartInfo.CreateNoWindow = True
+        On Error GoTo Fehler_aufgetreten
         p.Start()
         progressbar1.Minimum = 1
         progressbar1.Maximum = 45
@@ -48,7 +49,6 @@ Public Class USBtiny
         ' The loop reads synchronously on the UI thread, so Refresh is what makes the text repaint
         ' while the process runs.
         consolenoutput.Refresh()
-        On Error GoTo Fehler_aufgetreten
         sr = p.StandardError
         consolenoutput.Refresh()
         zz = ""
@@ -156,6 +156,7 @@ Fehler_aufgetreten:
         p.StartInfo.RedirectStandardError = True
         p.StartInfo.RedirectStandardInput = False
         p.StartInfo.CreateNoWindow = True
+        On Error GoTo Fehler_aufgetreten
         p.Start()
         progressbar1.Minimum = 1
         progressbar1.Maximum = 45
@@ -166,7 +167,6 @@ Fehler_aufgetreten:
         consolenoutput.Text = orgfeldtext
         consolenoutput.AppendText("Schreibe gewählte Fuses" & vbCrLf)
         consolenoutput.Refresh()
-        On Error GoTo Fehler_aufgetreten
         sr = p.StandardError
         consolenoutput.Refresh()
         zz = ""
@@ -235,6 +235,7 @@ Fehler_aufgetreten:
         p.StartInfo.RedirectStandardOutput = True
         p.StartInfo.RedirectStandardInput = False
         p.StartInfo.CreateNoWindow = True
+        On Error GoTo Fehler_aufgetreten
         p.Start()
         progressbar1.Minimum = 1
         progressbar1.Maximum = 45
@@ -244,7 +245,6 @@ Fehler_aufgetreten:
         prozentvortschritt = 0
         consolenoutput.Text = orgfeldtext
         consolenoutput.Refresh()
-        On Error GoTo Fehler_aufgetreten
         sr = p.StandardOutput
         consolenoutput.Refresh()
         zz = ""
@@ -335,6 +335,7 @@ Fehler_aufgetreten:
         p.StartInfo.RedirectStandardError = True
         p.StartInfo.RedirectStandardInput = False
         p.StartInfo.CreateNoWindow = True
+        On Error GoTo Fehler_aufgetreten
         p.Start()
         progressbar1.Minimum = 1
         progressbar1.Maximum = 45
@@ -362,9 +363,6 @@ Fehler_aufgetreten:
                     consolenoutput.Refresh()
                 End If
                 If beginn = 12 Then
-                    ' Error trapping only starts here. A runtime error on an earlier line in this
-                    ' method is not routed to Fehler_aufgetreten.
-                    On Error GoTo Fehler_aufgetreten
                     ' The byte count is the text from position 28 up to the first "b". If there is
                     ' no "b", IndexOf returns -1 and Remove throws.
                     Fullstring = zz.Substring(28, zz.Length - 28)

@@ -148,13 +148,42 @@ Public Class USBtinyTests
     End Sub
 
     <Fact>
-    Sub UploadWithoutHexFileFails()
+    Sub UploadWithoutHexFileOrChipFails()
         Using form = OpenForm()
             Choose(form, "ATmega328P")
             form.datnamfeld.Text = ""
             form.startavrdudebutton.PerformClick()
             Assert.Contains("FEHLER", form.consolenoutput.Text)
             Assert.Contains("keine Hex-Datei angegeben", form.consolenoutput.Text)
+
+            ' With no chip, the sixth line that avrdude prints is blank.
+            form.datnamfeld.Text = Path.GetTempFileName()
+            Environment.SetEnvironmentVariable("USBTINY_CHIP", "none")
+            Try
+                form.startavrdudebutton.PerformClick()
+            Finally
+                Environment.SetEnvironmentVariable("USBTINY_CHIP", Nothing)
+            End Try
+            Assert.Contains("FEHLER", form.consolenoutput.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub EveryActionWithoutAvrdudeOnPathFails()
+        Dim searchPath = Environment.GetEnvironmentVariable("PATH")
+        Using form = OpenForm()
+            Choose(form, "ATmega328P")
+            Environment.SetEnvironmentVariable("PATH", Path.GetTempPath())
+            Try
+                For Each act As Action In {Sub() form.startavrdudebutton.PerformClick(), Sub() form.sigbutton.PerformClick(),
+                                           Sub() form.readfusebutton.PerformClick(), Sub() WriteFusesAnsweringYes(form)}
+                    form.consolenoutput.Text = ""
+                    act()
+                    Assert.Contains("FEHLER", form.consolenoutput.Text)
+                Next
+            Finally
+                Environment.SetEnvironmentVariable("PATH", searchPath)
+            End Try
         End Using
     End Sub
 
