@@ -201,7 +201,7 @@ Fehler_aufgetreten:
         p.WaitForExit()
         scrolltobottom()
         progressbar1.Value = 1
-        If prozentvortschritt >= 8 Then
+        If prozentvortschritt >= 8 And p.ExitCode = 0 Then
             consolenoutput.AppendText(vbCrLf & "Fuses gesetzt" & vbCrLf & vbCrLf)
             consolenoutput.Refresh()
             consolenoutput.AppendText(" ")

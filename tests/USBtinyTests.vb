@@ -248,11 +248,17 @@ Public Class USBtinyTests
     End Sub
 
     <Fact>
-    Sub WritingAnEmptyCheckedFuseFails()
+    Sub WritingAnEmptyCheckedFuseOrToAnotherPartFails()
         Using form = OpenForm()
             Choose(form, "ATmega328P")
             form.hicheck.Checked = True
             form.hfusefeld.Text = ""
+            WriteFusesAnsweringYes(form)
+            Assert.Contains("FEHLER", form.consolenoutput.Text)
+            Assert.DoesNotContain("Fuses gesetzt", form.consolenoutput.Text)
+
+            form.hfusefeld.Text = "D9"
+            Choose(form, "ATtiny85")
             WriteFusesAnsweringYes(form)
             Assert.Contains("FEHLER", form.consolenoutput.Text)
             Assert.DoesNotContain("Fuses gesetzt", form.consolenoutput.Text)
