@@ -436,7 +436,7 @@ Fehler_aufgetreten:
         My.Settings.Save()
 
     End Sub
-    Private Sub comselect_SelectedIndexChanged(sender As Object, e As EventArgs) Handles partselect.SelectedIndexChanged
+    Private Sub partselect_SelectedIndexChanged(sender As Object, e As EventArgs) Handles partselect.SelectedIndexChanged
         Dim aktstring As String
         Dim selectedpartindex As Integer
         aktstring = partselect.SelectedItem.ToString
